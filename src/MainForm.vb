@@ -15,7 +15,7 @@ Public Class MainForm
 			Dim returnCode As Integer
 			returnCode = loadArray(fd.FileName)
 			If returnCode <> -1 Then
-				txtFileName.Text = "Finished: " & fd.FileName.Replace(".csv", "_output.txt")
+				txtFileName.Text = "Finished: " & System.IO.Path.ChangeExtension(fd.FileName, Nothing) & "_output.txt"
 			End If
 		Else
 			txtFileName.Text = ""
@@ -28,7 +28,7 @@ Public Class MainForm
 		Dim sw as System.IO.StreamWriter
 
         ' This output path must match the one shown in CmdLoadClick.
-        sw = New System.IO.StreamWriter(pathToFile.Replace(".csv", "_output.txt"))
+        sw = New System.IO.StreamWriter(System.IO.Path.ChangeExtension(pathToFile, Nothing) & "_output.txt")
 		
 		Try
 			sr = New System.IO.StreamReader(pathToFile, System.Text.Encoding.UTF7)

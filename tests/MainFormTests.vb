@@ -68,6 +68,19 @@ Public Class MainFormTests
 	End Sub
 
 	<Fact>
+	Public Sub ProcessFileWithUpperCaseExtensionKeepsTheDeckAndWritesBesideIt()
+		Dim deck As String = IO.Path.Combine(folder, "DECK.CSV")
+		IO.File.Move(WriteDeck("Quantity,Card Name", "1,Sol Ring"), deck)
+		AnswerDialog(deck)
+		form.CmdLoadClick(form, EventArgs.Empty)
+
+		Dim output As String = IO.Path.Combine(folder, "DECK_output.txt")
+		Assert.Equal("Finished: " & output, form.Controls("txtFileName").Text)
+		Assert.Equal({"Quantity,Card Name", "1,Sol Ring"}, IO.File.ReadAllLines(deck))
+		Assert.Contains("1 [C]Sol Ring[/C]", IO.File.ReadAllText(output))
+	End Sub
+
+	<Fact>
 	Public Sub ProcessFileUntickedWritesLinksWithSpacesEncoded()
 		Dim output As String = Post(False, "Quantity,Card Name", "4,Lightning Bolt", "1,Sol Ring", "20,Forest")
 		Const link As String = " [URL=http://ww2.wizards.com/gatherer/CardDetails.aspx?&name="
