@@ -33,6 +33,7 @@ Public Class MainForm
 		Try
 			sr = New System.IO.StreamReader(pathToFile, System.Text.Encoding.UTF7)
 		Catch ex As Exception
+			sw.Close()
 			MessageBox.Show(pathToFile & " is locked, do you have it open?")
             txtFileName.Text = "Error loading file"
             Return -1
@@ -56,6 +57,7 @@ Public Class MainForm
         Dim sGold As String
         Dim sHybrid As String
 
+		Try
 		While (sr.EndOfStream = False)
 			line = sr.ReadLine
 			If line.Contains("(") Then
@@ -163,8 +165,10 @@ Public Class MainForm
         sw.Write(vbNewLine)
         sw.Write("Created by Cardsmith's export enhancer, see: http://www.deckarticles.example/ArticleDisplay.asp?AID=383 for more information")
         
+		Finally
 		sr.Close()
         sw.Close()
+		End Try
 
 		Return 1
 	End Function
@@ -204,6 +208,7 @@ Public Class MainForm
 			counter = counter + 1
 
 		End While
+		sr.Close()
 		
     End Sub
 	
