@@ -44,8 +44,6 @@ Public Class MainForm
 		Dim delimiter As String
 		Dim cardName As String
 		Dim cardType As Integer
-		Dim sCardType As String
-		Dim i As Integer
 
         Dim sWhite As String
         Dim sBlue As String
